@@ -214,7 +214,7 @@ Public Class HijriSH
         Else
             '3. Calculating Number of DayOfYear in Previous Months
             NumOfDaysPrevMonths = 79
-            NumOfDaysInGYear = 365
+            NumOfDaysInGYear = If(Date.IsLeapYear(GYear), 366, 365)
         End If
 
         ' 4. Calculating DayOfYear in Gregorian Calendar
