@@ -205,17 +205,10 @@ Public Class HijriSH
         '2. Calculating Corresponding DayOfYear in Gregorian Calendar
         CDayOfYear = DayOfYear()
 
-        ' Solar day 1 maps to Gregorian day 80, or 81 when the previous solar year and this
-        ' Gregorian year are both leap. Ex: 1 Farvardin 1361 gives 79 + 1 = 80, which is 21 March
-        ' 1982.
-        If ShamsiIsLeap(Year - 1) And Date.IsLeapYear(GYear) Then
-            NumOfDaysPrevMonths = 80
-            NumOfDaysInGYear = 366
-        Else
-            '3. Calculating Number of DayOfYear in Previous Months
-            NumOfDaysPrevMonths = 79
-            NumOfDaysInGYear = If(Date.IsLeapYear(GYear), 366, 365)
-        End If
+        '3. Calculating Number of DayOfYear in Previous Months
+        ' Ex: 1 Farvardin 1361 gives 79 + 1 = 80, which is 21 March 1982.
+        NumOfDaysPrevMonths = FarvardinFirst(Year).DayOfYear - 1
+        NumOfDaysInGYear = If(Date.IsLeapYear(GYear), 366, 365)
 
         ' 4. Calculating DayOfYear in Gregorian Calendar
         GDayOfYear = NumOfDaysPrevMonths + CDayOfYear
@@ -326,26 +319,16 @@ Public Class HijriSH
         ' Calculating Shamsi Year
         Me.Year = GregorianDate.Year - 621
 
-        ' Checking if Gregorian Date is less than 21 Mar
-        ' that difference Between Shamsi And Gregorian is 79 days!
+        ' Checking if Gregorian Date is earlier than 1 Farvardin
         Dim DayOfYear As Integer
         Dim Diff As Integer
         ' Diff is the Gregorian day of year just before 1 Farvardin.
-        If ShamsiIsLeap(Year - 1) And Date.IsLeapYear(GregorianDate.Year) Then
-            Diff = 80
-        Else
-            Diff = 79
-        End If
+        Diff = FarvardinFirst(Year).DayOfYear - 1
 
         If GregorianDate.DayOfYear <= Diff Then
             'The Gregorian date is earlier than 1 FARVARDIN, so shamsi year is one year earlier.
             Year = Year - 1
-            ' 286 = 365 - 79 is the solar day of 31 December. Ex: 1 January in a common year gives
-            ' 287, which is 11 Dey.
-            DayOfYear = 286 + GregorianDate.DayOfYear
-            If ShamsiIsLeap(Year) And Not Date.IsLeapYear(GregorianDate.Year) Then
-                DayOfYear = DayOfYear + 1
-            End If
+            DayOfYear = (GregorianDate.Date - FarvardinFirst(Year)).Days + 1
         Else
             DayOfYear = GregorianDate.DayOfYear - Diff
         End If
@@ -385,6 +368,21 @@ Public Class HijriSH
 
     End Sub
 
+    Private Function FarvardinFirst(ByVal ShYear As Integer) As Date
+
+        'Returns the Gregorian date of 1 Farvardin of ShYear.
+        '1 Farvardin 1361 is 21 March 1982; each solar year moves it on by its own length.
+
+        Dim i As Integer
+        FarvardinFirst = #3/21/1982#
+        For i = 1361 To ShYear - 1
+            FarvardinFirst = FarvardinFirst.AddDays(If(ShamsiIsLeap(i), 366, 365))
+        Next i
+        For i = ShYear To 1360
+            FarvardinFirst = FarvardinFirst.AddDays(-If(ShamsiIsLeap(i), 366, 365))
+        Next i
+    End Function
+
     Public Function ShamsiIsLeap(ByVal Year As Integer) As Boolean
 
         'Determines That Shamsi Year is Leap or not
@@ -408,6 +406,9 @@ Public Class HijriSH
 
         'Adds Days to Shamsi Date
 
+        ' Counts from day 1, so that AddMonth never moves the day back to the end of a month.
+        DayToAdd = DayToAdd + Me.Day - 1
+        Me.Day = 1
         Do While (DayToAdd + Me.Day > NumberOfMonthDays(Me.Month, Me.Year))
             DayToAdd = DayToAdd - NumberOfMonthDays(Me.Month, Me.Year)
             AddMonth(1)
@@ -448,6 +449,8 @@ Public Class HijriSH
             Me.Month = Me.Month - 12
             Me.Year = Me.Year + 1
         End If
+        ' A day past the end of the new month becomes its last day.
+        Me.Day = Min(Me.Day, NumberOfMonthDays(Me.Month, Me.Year))
     End Sub
 
     Public Sub DiffMonth(ByVal MonthToAdd As Integer)
@@ -465,6 +468,7 @@ Public Class HijriSH
             Me.Month = Me.Month + 12
             Me.Year = Me.Year - 1
         End If
+        Me.Day = Min(Me.Day, NumberOfMonthDays(Me.Month, Me.Year))
 
     End Sub
 

@@ -19,6 +19,11 @@ Public Class HijriSHTests
         Assert.Equal("1370/12/30", hd.ToString())
         hd.SetGregorianDate = #3/21/1992#
         Assert.Equal("1371/01/01", hd.ToString())
+        ' Nowruz falls on 20 March in 2029 and on 21 March in 1958, common years both.
+        hd.SetGregorianDate = #1/1/2029#
+        Assert.Equal("1407/10/12", hd.ToString())
+        hd.SetGregorianDate = #1/1/1959#
+        Assert.Equal("1337/10/11", hd.ToString())
     End Sub
 
     <Fact>
@@ -39,6 +44,8 @@ Public Class HijriSHTests
         Assert.Equal(#4/26/1982#, hd.GetGregorianDate)
         hd.SetShamsiDate = "1371/01/01"
         Assert.Equal(#3/21/1992#, hd.GetGregorianDate)
+        hd.SetShamsiDate = "1408/01/01"
+        Assert.Equal(#3/20/2029#, hd.GetGregorianDate)
     End Sub
 
     <Fact>
@@ -79,6 +86,18 @@ Public Class HijriSHTests
         Assert.Equal("1406/05/10", hd.ToString())
         hd.DiffYear(5)
         Assert.Equal("1401/05/10", hd.ToString())
+
+        ' A day past the end of the new month becomes its last day.
+        hd.SetShamsiDate = "1403/06/31"
+        hd.AddMonth(1)
+        Assert.Equal("1403/07/30", hd.ToString())
+        Assert.Equal(#10/21/2024#, hd.GetGregorianDate)
+        hd.SetShamsiDate = "1405/01/31"
+        hd.DiffMonth(1)
+        Assert.Equal("1404/12/29", hd.ToString())
+        hd.SetShamsiDate = "1403/06/31"
+        hd.AddDay(1)
+        Assert.Equal("1403/07/01", hd.ToString())
     End Sub
 
 End Class
