@@ -46,11 +46,7 @@ Public Class HijriSHTests
         Assert.Equal(#3/21/1992#, hd.GetGregorianDate)
         hd.SetShamsiDate = "1408/01/01"
         Assert.Equal(#3/20/2029#, hd.GetGregorianDate)
-    End Sub
-
-    <Fact>
-    Public Sub ShamsiToGregorianInLeapGregorianYear()
-        Dim hd As New HijriSH
+        ' 1403 starts in the leap year 2024: 11 Dey is 31 December, and Esfand falls in 2025.
         hd.SetShamsiDate = "1403/10/11"
         Assert.Equal(#12/31/2024#, hd.GetGregorianDate)
         hd.SetShamsiDate = "1403/12/30"
