@@ -438,12 +438,12 @@ Public Class HijriSH
 
         'Adds Months to Shamsi Date
 
-        Dim iYear As Integer = MonthToAdd Mod 12
-        Dim iMonth As Integer = Int(MonthToAdd / 12)
-        If iMonth >= 1 Then
-            AddYear(CInt(iMonth))
+        Dim iMonth As Integer = MonthToAdd Mod 12
+        Dim iYear As Integer = Int(MonthToAdd / 12)
+        If iYear >= 1 Then
+            AddYear(iYear)
         End If
-        Me.Month = Me.Month + iYear
+        Me.Month = Me.Month + iMonth
         ' A single wrap is enough, because the remainder is below 12.
         If Me.Month > 12 Then
             Me.Month = Me.Month - 12
@@ -453,16 +453,16 @@ Public Class HijriSH
         Me.Day = Min(Me.Day, NumberOfMonthDays(Me.Month, Me.Year))
     End Sub
 
-    Public Sub DiffMonth(ByVal MonthToAdd As Integer)
+    Public Sub DiffMonth(ByVal MonthToSubtract As Integer)
         ' This Sub Diffs Months
 
-        Dim iYear As Integer = MonthToAdd Mod 12
-        Dim iMonth As Integer = Int(MonthToAdd / 12)
-        If iMonth >= 1 Then
-            DiffYear(iMonth)
+        Dim iMonth As Integer = MonthToSubtract Mod 12
+        Dim iYear As Integer = Int(MonthToSubtract / 12)
+        If iYear >= 1 Then
+            DiffYear(iYear)
         End If
 
-        Me.Month = Me.Month - iYear
+        Me.Month = Me.Month - iMonth
 
         If Me.Month < 1 Then
             Me.Month = Me.Month + 12
@@ -479,11 +479,11 @@ Public Class HijriSH
         Year = Year + YearToAdd
     End Sub
 
-    Public Sub DiffYear(ByVal YearToAdd As Integer)
+    Public Sub DiffYear(ByVal YearToSubtract As Integer)
 
         'Subtracts Year from Shamsi Date!
 
-        Year = Year - YearToAdd
+        Year = Year - YearToSubtract
 
     End Sub
 
