@@ -234,7 +234,6 @@ Public Class HijriSH
         Dim dayOfMonth As Integer
         Dim Month As Integer = 1
         Dim cmonth As Integer
-        Dim dt As Date
 
         ' Takes the first month whose running total reaches DayOfYear. If DayOfYear exceeds the
         ' year length, cmonth stays 0.
@@ -257,8 +256,7 @@ Public Class HijriSH
         Loop Until Month = 13
 
         Try
-            dt = New Date(CYear, cmonth, dayOfMonth)
-            GregorianDate = dt
+            GregorianDate = New Date(CYear, cmonth, dayOfMonth)
 
         Catch exc As Exception
             MsgBox(DayOfYear & " - " & CYear)
