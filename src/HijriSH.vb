@@ -312,7 +312,7 @@ Public Class HijriSH
         End If
     End Function
 
-    Private Function ToShamsi()
+    Private Sub ToShamsi()
 
         ' Calculating Shamsi Year
         Me.Year = GregorianDate.Year - 621
@@ -336,8 +336,7 @@ Public Class HijriSH
 
         DayOfYearToShamsi(DayOfYear)
 
-        Return Nothing
-    End Function
+    End Sub
 
     Private Sub DayOfYearToShamsi(ByVal DayOfYear As Integer)
 
