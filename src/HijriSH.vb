@@ -415,7 +415,6 @@ Public Class HijriSH
     End Sub
 
     Public Function NumberOfMonthDays(ByVal MonthNumber As Integer, ByVal ShYear As Integer) As Integer
-        NumberOfMonthDays = Nothing
         ' Months below 1 count as 31 days. Months above 12 return 0.
         If MonthNumber <= 6 Then
             NumberOfMonthDays = 31
