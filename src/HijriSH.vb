@@ -383,8 +383,8 @@ Public Class HijriSH
     Public Function ShamsiIsLeap(ByVal Year As Integer) As Boolean
 
         'Determines That Shamsi Year is Leap or not
-        'Shamsi Leap Year has 30 Spend Days
-        'Shamsi Not Leap Year has 29 Spend Days
+        'Shamsi Leap Year has 30 Esfand Days
+        'Shamsi Not Leap Year has 29 Esfand Days
 
         Dim Deg As Integer
         ' Leap years follow a 33-year cycle with 8 leap remainders. A negative Year gives a
